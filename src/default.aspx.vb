@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Xml
 
-Class tv_Default
+Public Class tv_Default
     Inherits System.Web.UI.Page
 
     Private mediaTags As Integer
@@ -13,7 +13,7 @@ Class tv_Default
     Private nowRun As Integer
 
     Protected Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
-        tvFile.Load(Page.MapPath("\config\tvseries.xml"))
+        tvFile.Load(Page.MapPath("/config/tvseries.xml"))
         eleMedia = CType(tvFile.SelectSingleNode("TvMediaLib"), XmlElement)
         mediaTags = eleMedia.SelectNodes("media").Count
 
