@@ -6,7 +6,7 @@ Imports System.Xml
 Public Class tv_Default
     Inherits System.Web.UI.Page
 
-    Private mediaTags As Integer
+    Private mediaCount As Integer
     Private tvFile As New XmlDocument
     Private eleMedia As XmlElement
     Private writeString As String
@@ -15,7 +15,7 @@ Public Class tv_Default
     Protected Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
         tvFile.Load(Page.MapPath("/config/tvseries.xml"))
         eleMedia = CType(tvFile.SelectSingleNode("TvMediaLib"), XmlElement)
-        mediaTags = eleMedia.SelectNodes("media").Count
+        mediaCount = eleMedia.SelectNodes("media").Count
 
     End Sub
 
@@ -25,7 +25,7 @@ Public Class tv_Default
 
     Protected Sub writeBlocks()
         writeString = ""
-        For i As Integer = 0 To mediaTags - 1
+        For i As Integer = 0 To mediaCount - 1
             If nowRun = 0 Then
                 writeString &= "<div class=""row"">"
             End If
@@ -47,7 +47,7 @@ Public Class tv_Default
         ' The loop closes a row only after its third item, so a partial last row needs closing
         ' here. For example, 7 items give rows of 3, 3 and 1. With 0 items no row is opened and
         ' none is closed.
-        If mediaTags Mod 3 <> 0 Then
+        If mediaCount Mod 3 <> 0 Then
             writeString &= "</div>"
         End If
         Response.Write(writeString)
