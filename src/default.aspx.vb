@@ -55,7 +55,6 @@ Public Class tv_Default
 
     Protected Sub getCat()
         For i As Integer = 0 To eleMedia.SelectSingleNode("common").SelectNodes("tagd").Count - 1
-            writeString = ""
             ' Labels in "tags" pair with "tagd" filters by index, so "tags" needs at least as many
             ' entries.
             writeString = "<li class=""filter"" data-filter=""" & eleMedia.SelectSingleNode("common").SelectNodes("tagd").Item(i).InnerText & """><span>" & eleMedia.SelectSingleNode("common").SelectNodes("tags").Item(i).InnerText & "</span></li>"
